@@ -165,7 +165,7 @@ Public Class RenvenixCrystal
             ' String values longer than 254 characters are shortened before being stored. Other
             ' types pass unchanged.
             If CStr(Dato).Length > 254 Then
-                Dato = CStr(Dato).Substring(0, 253)
+                Dato = CStr(Dato).Substring(0, 254)
             End If
         End If
         ParValue.Value = Dato
@@ -633,6 +633,7 @@ Public Class RenvenixCrystal
             ConexBDTemp = Nothing
             OrdCampos = Nothing
             FilSubRep = Nothing
+            ParSubRep = Nothing
             GruposCampos = Nothing
             FormulasTexto = Nothing
             mDatos = Nothing

@@ -71,6 +71,11 @@ Public Class RenvenixGrilla
             Estilo = TablaEstilo
         End If
         Estilo.PreferredRowHeight = AltoFila
+        ' The column widths saved by GrabarSeteo for this grid, or the Configuracion given.
+        Me.Configuracion = Configuracion
+        If Registro <> "" Then
+            Me.Configuracion = GetSetting(Application.ProductName, Registro, Grilla.Name, Configuracion)
+        End If
 
     End Sub
     Sub AgregoColumna(ByVal Campo As String, Optional ByVal Cabezal As String = "",
@@ -343,10 +348,26 @@ Public Class RenvenixGrilla
             Grilla.CaptionText = Titulo
             Grilla.CaptionVisible = True
         End If
+        ' Widths in column order, as "75;120;40"; an empty text keeps the widths given.
+        If Configuracion <> "" Then
+            Dim Anchos() As String = Configuracion.Split(";"c)
+            For i As Integer = 0 To Math.Min(Anchos.Length, Estilo.GridColumnStyles.Count) - 1
+                Estilo.GridColumnStyles(i).Width = CInt(Anchos(i))
+            Next
+        End If
 
     End Sub
+    ''' <summary>
+    ''' Saves the column widths of the grid's first table style for the next InicioSeteo of the same
+    ''' grid, under section Registro and key Grilla.Name. An empty Registro saves nothing.
+    ''' </summary>
     Sub GrabarSeteo(ByVal Registro As String, ByVal Grilla As DataGrid)
-
+        If Registro = "" Then Exit Sub
+        Dim Anchos(Grilla.TableStyles(0).GridColumnStyles.Count - 1) As String
+        For i As Integer = 0 To Anchos.Length - 1
+            Anchos(i) = Grilla.TableStyles(0).GridColumnStyles(i).Width
+        Next
+        SaveSetting(Application.ProductName, Registro, Grilla.Name, String.Join(";", Anchos))
     End Sub
     Sub ColumnaSiguiente(ByVal Formulario As Form, ByVal Grilla As DataGrid, ByVal TotalFilas As Integer,
         Optional ByVal UltimaColumna As Integer = 32767, Optional ByVal AgregarFila As Boolean = True,
