@@ -121,7 +121,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
         End Sub
         Friend Overrides Sub Render(ByVal Lines As List(Of String))
             MyBase.Render(Lines)
-            If Font IsNot Nothing Then Lines(Lines.Count - 1) &= " " & Font.Name & " " & Font.SizeInPoints & " " & Font.Style.ToString
+            If Font IsNot Nothing Then Lines(Lines.Count - 1) &= " " & Font.OriginalFontName & " " & Font.SizeInPoints & " " & Font.Style.ToString
             If Table.Data Is Nothing Then Return
             For Each Row As DataRow In Table.Data.Rows
                 Lines.Add("    " & Row(Field.Name).ToString)
