@@ -1,5 +1,3 @@
-Imports MinoLix.RenvenixCrystal
-
 Public Class RenvenixCrystalTests
     Private ReadOnly Reporte As New MinoLix.RenvenixCrystal
     Private ReadOnly Pdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "MinoLix-prueba.pdf")

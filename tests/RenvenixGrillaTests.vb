@@ -1,5 +1,3 @@
-Imports MinoLix
-
 Public Class RenvenixGrillaTests
     Implements IDisposable
     Private ReadOnly Formulario As New Form With {.Size = New Size(600, 300)}
@@ -196,7 +194,7 @@ Public Class RenvenixGrillaTests
         ' Without Registro nothing is read back.
         Otra.InicioSeteo("", Grilla, , True)
         Otra.AgregoColumna("Codigo")
-        Otra.FinSeteo("", Grilla, "Clientes", Tabla)
+        Otra.FinSeteo("", Grilla, "Clientes")
         Assert.Equal(75, Grilla.TableStyles(0).GridColumnStyles(0).Width)
     End Sub
 End Class
