@@ -604,8 +604,9 @@ Public Class RenvenixCrystal
                 ' and is not reset between runs.
                 rpt.PrintToPrinter(mCopias, False, 0, 0)
             ElseIf Accion = OPCION_INFORME.cVistaPreliminar Then
-                ' The loaded document is handed to the viewer and is not disposed here.
+                ' The loaded document is handed to the viewer, and frmReporte closes it.
                 PClaseMa.AbrirFormCrystal(rpt, Titulo)
+                rpt = Nothing
             Else
                 ' Any action other than printing or preview is treated as PDF export. With no file
                 ' name nothing is output and no error is raised.
@@ -627,6 +628,8 @@ Public Class RenvenixCrystal
             ' output was produced.
             PClaseMa.MensajeError(ex, "Error al ejecutar reporte")
         Finally
+            ' The loaded document is closed here unless the viewer took it.
+            If Not IsNothing(rpt) Then rpt.Close()
             ' Every queued setting is cleared after each run, whether it succeeded or failed.
             ' ConexBD, the report path and mCopias persist into the next call.
             ParFields = New ParameterFields

@@ -440,6 +440,9 @@ Public Class RenvenixGrilla
                 Exit For
             End If
         Next
+        ' If none is editable, ColumnaNueva keeps the current column, and the row change below
+        ' still happens.
+        If i = TotalColumnas Then ColumnaNueva = ColumnaActual
         ' Wrapping backwards moves up one row. On row 0 the cursor stays on row 0 at the wrapped
         ' column.
         If ColumnaNueva >= ColumnaActual Then

@@ -77,6 +77,11 @@ Public Class RenvenixCrystalTests
         ' Longer texts are cut to 254 characters.
         Assert.Contains("Parameter Empresa = " & New String("x"c, 254) & vbCrLf, Vista.Controls("crReporte").Text)
         Assert.Same(Cursors.Default, Principal.Cursor)
+        ' The viewer keeps its report open until the form closes.
+        Dim Documento = CType(Vista.Controls("crReporte"), CrystalDecisions.Windows.Forms.CrystalReportViewer).ReportSource
+        Assert.True(Documento.IsLoaded)
+        Vista.Close()
+        Assert.False(Documento.IsLoaded)
         Principal.Close()
     End Sub
 

@@ -153,6 +153,13 @@ Public Class RenvenixGrillaTests
         Assert.Equal("1,1", Desde(1, 2, Sub() Renvenix.ColumnaAnterior(Formulario, Grilla)))
         Assert.Equal("0,2", Desde(1, 1, Sub() Renvenix.ColumnaAnterior(Formulario, Grilla)))
         Assert.Equal("0,2", Desde(0, 1, Sub() Renvenix.ColumnaAnterior(Formulario, Grilla)))
+        ' With Nombre the only editable column, the cursor keeps it and only moves up.
+        Renvenix.InicioSeteo("", Grilla, , True)
+        Renvenix.AgregoColumna("Codigo")
+        Renvenix.AgregoColumna("Nombre", , , , , , False)
+        Renvenix.AgregoColumBool("Activo")
+        Renvenix.FinSeteo("", Grilla, "Clientes", Tabla)
+        Assert.Equal("0,1", Desde(1, 1, Sub() Renvenix.ColumnaAnterior(Formulario, Grilla)))
     End Sub
 
     <Fact>

@@ -171,8 +171,20 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Public ReadOnly Property PrintOptions As New PrintOptions
         Public ReadOnly Property ExportOptions As New ExportOptions
 
+        ''' <summary>True from Load until Close.</summary>
+        Public ReadOnly Property IsLoaded As Boolean
+
         Public Sub Load(ByVal Path As String)
             Read(XElement.Load(Path))
+            _IsLoaded = True
+        End Sub
+
+        ''' <summary>Releases the loaded report: its tables let go of their data.</summary>
+        Public Sub Close()
+            For Each Tabla In Database.Tables
+                Tabla.SetDataSource(Nothing)
+            Next
+            _IsLoaded = False
         End Sub
 
         Private Sub Read(ByVal Report As XElement)
