@@ -97,7 +97,7 @@ Public Class RenvenixGrilla
             With Texto
                 .MappingName = Campo
                 If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                    .HeaderText = Cabezal & "  " & ChrW(9)
+                    .HeaderText = Cabezal & "  " & vbTab
                 Else
                     .HeaderText = Cabezal
                 End If
@@ -118,7 +118,7 @@ Public Class RenvenixGrilla
                 With Texto
                     .MappingName = Campo
                     If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                        .HeaderText = Cabezal & "  " & ChrW(9)
+                        .HeaderText = Cabezal & "  " & vbTab
                     Else
                         .HeaderText = Cabezal
                     End If
@@ -137,7 +137,7 @@ Public Class RenvenixGrilla
                 With Texto
                     .MappingName = Campo
                     If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                        .HeaderText = Cabezal & "  " & ChrW(9)
+                        .HeaderText = Cabezal & "  " & vbTab
                     Else
                         .HeaderText = Cabezal
                     End If
@@ -171,7 +171,7 @@ Public Class RenvenixGrilla
             With Texto
                 .MappingName = Campo
                 If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                    .HeaderText = Cabezal & "  " & ChrW(9)
+                    .HeaderText = Cabezal & "  " & vbTab
                 Else
                     .HeaderText = Cabezal
                 End If
@@ -194,7 +194,7 @@ Public Class RenvenixGrilla
                 With Texto
                     .MappingName = Campo
                     If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                        .HeaderText = Cabezal & "  " & ChrW(9)
+                        .HeaderText = Cabezal & "  " & vbTab
                     Else
                         .HeaderText = Cabezal
                     End If
@@ -213,7 +213,7 @@ Public Class RenvenixGrilla
                 With Texto
                     .MappingName = Campo
                     If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                        .HeaderText = Cabezal & "  " & ChrW(9)
+                        .HeaderText = Cabezal & "  " & vbTab
                     Else
                         .HeaderText = Cabezal
                     End If
@@ -255,7 +255,7 @@ Public Class RenvenixGrilla
             With Bool
                 .MappingName = Campo
                 If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                    .HeaderText = Cabezal & "  " & ChrW(9)
+                    .HeaderText = Cabezal & "  " & vbTab
                 Else
                     .HeaderText = Cabezal
                 End If
@@ -273,7 +273,7 @@ Public Class RenvenixGrilla
             With Bool
                 .MappingName = Campo
                 If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                    .HeaderText = Cabezal & "  " & ChrW(9)
+                    .HeaderText = Cabezal & "  " & vbTab
                 Else
                     .HeaderText = Cabezal
                 End If
@@ -302,7 +302,7 @@ Public Class RenvenixGrilla
         With Columna
             .MappingName = Campo
             If Alineacion = Windows.Forms.HorizontalAlignment.Right Then
-                .HeaderText = Cabezal & "  " & ChrW(9)
+                .HeaderText = Cabezal & "  " & vbTab
             Else
                 .HeaderText = Cabezal
             End If
@@ -378,13 +378,13 @@ Public Class RenvenixGrilla
         Dim Cell As DataGridCell
         Cell = Grilla.CurrentCell
         ColumnaActual = Cell.ColumnNumber
-        ' VB evaluates And before Or, so unless Tecla is 13 (Keys.Enter), any UltimaColumna is
+        ' VB evaluates And before Or, so unless Tecla is Keys.Enter, any UltimaColumna is
         ' replaced by the last column. With Enter it is only clamped. With CantColTotal 5,
         ' UltimaColumna 2 stays 2 on Enter and becomes 4 for any other key.
-        If UltimaColumna > CantColTotal - 1 Or UltimaColumna < CantColTotal And Not Tecla = 13 Then
+        If UltimaColumna > CantColTotal - 1 Or UltimaColumna < CantColTotal And Not Tecla = Keys.Enter Then
             UltimaColumna = CantColTotal - 1
         End If
-        If Tecla = 13 And ColumnaActual > UltimaColumna Then
+        If Tecla = Keys.Enter And ColumnaActual > UltimaColumna Then
             ColumnaActual = UltimaColumna
         End If
         ColumnaNueva = ColumnaActual
@@ -463,10 +463,10 @@ Public Class RenvenixGrilla
         ' With no rows there is no cell to move to.
         If TotalFilas < 1 Then Exit Sub
         ColumnaActual = Grilla.CurrentCell.ColumnNumber
-        If UltimaColumna > CantColTotal - 1 Or UltimaColumna < CantColTotal And Not Tecla = 13 Then
+        If UltimaColumna > CantColTotal - 1 Or UltimaColumna < CantColTotal And Not Tecla = Keys.Enter Then
             UltimaColumna = CantColTotal - 1
         End If
-        If Tecla = 13 And ColumnaActual > UltimaColumna Then
+        If Tecla = Keys.Enter And ColumnaActual > UltimaColumna Then
             ColumnaActual = UltimaColumna
         End If
         ' Away from the last row the cursor only moves down, keeping the grid's own column rather
@@ -510,10 +510,10 @@ Public Class RenvenixGrilla
         Dim ColumnaActual, ColumnaNueva As Integer
         If TotalFilas < 1 Then Exit Sub
         ColumnaActual = Grilla.CurrentCell.ColumnNumber
-        If UltimaColumna > CantColTotal - 1 Or UltimaColumna < CantColTotal And Not Tecla = 13 Then
+        If UltimaColumna > CantColTotal - 1 Or UltimaColumna < CantColTotal And Not Tecla = Keys.Enter Then
             UltimaColumna = CantColTotal - 1
         End If
-        If Tecla = 13 And ColumnaActual > UltimaColumna Then
+        If Tecla = Keys.Enter And ColumnaActual > UltimaColumna Then
             ColumnaActual = UltimaColumna
         End If
         If Grilla.CurrentRowIndex > 0 Then

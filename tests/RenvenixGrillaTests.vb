@@ -143,7 +143,7 @@ Public Class RenvenixGrillaTests
         Assert.Equal("fuera", Desde(2, 2, Sub() Renvenix.ColumnaSiguiente(Formulario, Grilla, 3, , False)))
         Assert.Equal("2,1", Desde(2, 2, Sub() Renvenix.ColumnaSiguiente(Formulario, Grilla, 3, , False, Keys.Right)))
         ' UltimaColumna holds only for Enter; with any other key the scan goes to the last column.
-        Assert.Equal("1,1", Desde(0, 1, Sub() Renvenix.ColumnaSiguiente(Formulario, Grilla, 3, 1, , 13)))
+        Assert.Equal("1,1", Desde(0, 1, Sub() Renvenix.ColumnaSiguiente(Formulario, Grilla, 3, 1, , Keys.Enter)))
         Assert.Equal("0,2", Desde(0, 1, Sub() Renvenix.ColumnaSiguiente(Formulario, Grilla, 3, 1)))
     End Sub
 

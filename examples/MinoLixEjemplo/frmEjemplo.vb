@@ -48,7 +48,7 @@ Public Class frmEjemplo
     ' Enter moves to the next editable cell, on to the next row after the last.
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
         If keyData = Keys.Enter AndAlso grdClientes.ContainsFocus Then
-            Grilla.ColumnaSiguiente(Me, grdClientes, Tabla.Rows.Count, , False, 13)
+            Grilla.ColumnaSiguiente(Me, grdClientes, Tabla.Rows.Count, , False, Keys.Enter)
             Return True
         End If
         Return MyBase.ProcessCmdKey(msg, keyData)
