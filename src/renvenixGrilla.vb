@@ -10,7 +10,7 @@ Public Class RenvenixGrilla
     Private Configuracion As String
     Property ImageList() As ImageList
         Get
-            Return (Iconos)
+            Return Iconos
         End Get
         Set(ByVal Valor As ImageList)
             Iconos = Valor
@@ -375,9 +375,7 @@ Public Class RenvenixGrilla
 
 
         Dim ColumnaActual, ColumnaNueva, i As Integer
-        Dim Cell As DataGridCell
-        Cell = Grilla.CurrentCell
-        ColumnaActual = Cell.ColumnNumber
+        ColumnaActual = Grilla.CurrentCell.ColumnNumber
         ' VB evaluates And before Or, so unless Tecla is Keys.Enter, any UltimaColumna is
         ' replaced by the last column. With Enter it is only clamped. With CantColTotal 5,
         ' UltimaColumna 2 stays 2 on Enter and becomes 4 for any other key.
@@ -425,9 +423,7 @@ Public Class RenvenixGrilla
     Sub ColumnaAnterior(ByVal Formulario As Form, ByVal Grilla As DataGrid)
 
         Dim ColumnaActual, ColumnaNueva, i, TotalColumnas As Integer
-        Dim Cell As DataGridCell
-        Cell = Grilla.CurrentCell
-        ColumnaActual = Cell.ColumnNumber
+        ColumnaActual = Grilla.CurrentCell.ColumnNumber
         ColumnaNueva = ColumnaActual
         TotalColumnas = CantColTotal
 
@@ -536,10 +532,8 @@ Public Class RenvenixGrilla
     Function FilaActual(ByVal Grilla As DataGrid) As DataRow
         Try
             Dim CurrencyMgr As BindingManagerBase
-            Dim Row As DataRow
             CurrencyMgr = Grilla.BindingContext(Grilla.DataSource, Grilla.DataMember)
-            Row = CType(CurrencyMgr.Current, DataRowView).Row
-            Return Row
+            Return CType(CurrencyMgr.Current, DataRowView).Row
         Catch ex As Exception
             Return Nothing
         End Try
