@@ -352,7 +352,7 @@ Public Class RenvenixCrystal
     Public Sub ParametroSubReporte(ByVal SubReporte As String, ByVal Nombre As String, ByVal Dato As Object, ByVal TipoDato As VariantType)
         Dim ParField As New ParameterField
         Dim ParValue As New ParameterDiscreteValue
-        Dim Indice2 As Short
+        Dim Indice As Short
         ParValue.Value = Dato
         ParField.CurrentValues.Add(ParValue)
         ParField.ParameterFieldName = Nombre
@@ -360,16 +360,16 @@ Public Class RenvenixCrystal
         ParFields.Add(ParField)
 
         If IsNothing(ParSubRep) Then
-            Indice2 = 0
+            Indice = 0
         Else
-            Indice2 = ParSubRep.Length
+            Indice = ParSubRep.Length
         End If
-        ReDim Preserve ParSubRep(Indice2)
-        ParSubRep(Indice2).SubRep = SubReporte
+        ReDim Preserve ParSubRep(Indice)
+        ParSubRep(Indice).SubRep = SubReporte
         ' Each entry stores a reference to the same ParFields collection used for the main report.
         ' A sub-report therefore receives any queued parameter whose name matches, and the main
         ' report also receives sub-report parameters with matching names.
-        ParSubRep(Indice2).ParFields = ParFields
+        ParSubRep(Indice).ParFields = ParFields
 
     End Sub
     ''' <summary>Datos que llenaran el listado</summary>
@@ -397,7 +397,7 @@ Public Class RenvenixCrystal
     ''' <param name="ArchPdf">Archivo pdf a generar</param>
     Public Sub Imprimir(ByVal NomReporte As String, ByVal Accion As OPCION_INFORME, Optional ByVal Titulo As String = "", Optional ByVal ArchPdf As String = "")
         Dim rpt As New ReportDocument
-        Dim ConexBD2 As New ConnectionInfo
+        Dim ConexBD2 As ConnectionInfo
         Dim i As Short
         Dim rptObj As ReportObject
         Dim rptSubObj As SubreportObject
@@ -405,11 +405,10 @@ Public Class RenvenixCrystal
         Dim pf As ParameterFieldDefinition
         Dim pf2 As ParameterField
         Dim FParam As PARAM_SUBREP
-        Dim PClaseMa As New RenvenixPantalla
+        Dim Pantalla As New RenvenixPantalla
         Dim Field As FieldObject
         Dim Fuente As System.Drawing.Font
         Dim FieldDef As FieldDefinition
-        Dim FieldDef2 As FieldDefinition
         Dim EsOculto As Boolean
         Dim Opciones As DiskFileDestinationOptions
         Dim ExportOpts As ExportOptions
@@ -417,7 +416,7 @@ Public Class RenvenixCrystal
         Try
 
             ' The wait cursor is restored in Finally even if preparation fails.
-            PClaseMa.CursorMdi = Cursors.WaitCursor
+            Pantalla.CursorMdi = Cursors.WaitCursor
 
             'Antes chequeamos si tenemos conexion temporal a la BD
             If IsNothing(ConexBDTemp) Or Not IsNothing(ConTempSubRep) Then
@@ -575,16 +574,15 @@ Public Class RenvenixCrystal
                     Sort(i + Indice).Field = FieldDef
                     Sort(i + Indice).SortDirection = OrdCampos(i).Orden
                 Next
-                Sort = Nothing
             End If
 
 
             If Not IsNothing(GruposCampos) Then
                 For i = 0 To GruposCampos.Length - 1
-                    FieldDef2 = rpt.Database.Tables.Item(GruposCampos(i).Tabla).Fields(GruposCampos(i).Campo)
+                    FieldDef = rpt.Database.Tables.Item(GruposCampos(i).Tabla).Fields(GruposCampos(i).Campo)
                     ' Groups are addressed by the index given to GrupoCampo, and that group must
                     ' already exist in the report.
-                    rpt.DataDefinition.Groups(GruposCampos(i).Indice).ConditionField = FieldDef2
+                    rpt.DataDefinition.Groups(GruposCampos(i).Indice).ConditionField = FieldDef
                 Next
             End If
 
@@ -605,7 +603,7 @@ Public Class RenvenixCrystal
                 rpt.PrintToPrinter(mCopias, False, 0, 0)
             ElseIf Accion = OPCION_INFORME.cVistaPreliminar Then
                 ' The loaded document is handed to the viewer, and frmReporte closes it.
-                PClaseMa.AbrirFormCrystal(rpt, Titulo)
+                Pantalla.AbrirFormCrystal(rpt, Titulo)
                 rpt = Nothing
             Else
                 ' Any action other than printing or preview is treated as PDF export. With no file
@@ -626,7 +624,7 @@ Public Class RenvenixCrystal
         Catch ex As Exception
             ' Errors are shown to the user and not rethrown, so the caller cannot tell whether
             ' output was produced.
-            PClaseMa.MensajeError(ex, "Error al ejecutar reporte")
+            Pantalla.MensajeError(ex, "Error al ejecutar reporte")
         Finally
             ' The loaded document is closed here unless the viewer took it.
             If Not IsNothing(rpt) Then rpt.Close()
@@ -650,27 +648,27 @@ Public Class RenvenixCrystal
             OcultoSeccPie = Nothing
             DatoSeccion = Nothing
             ConTempSubRep = Nothing
-            PClaseMa.CursorMdi = Cursors.Default
+            Pantalla.CursorMdi = Cursors.Default
         End Try
     End Sub
     Private Sub AsignarConexion(ByRef rpt As ReportDocument, ByVal Conex As ConnectionInfo)
-        Dim cnTableLogOnInfo As New TableLogOnInfo
+        Dim cnTableLogOnInfo As TableLogOnInfo
         Dim rptTable As Table
         Dim rptTables As Tables
         rptTables = rpt.Database.Tables
-        Dim Campo As String
+        Dim NombreTabla As String
         If IsNothing(mDatos) Then
             For Each rptTable In rptTables
                 ' Takes the text after the last dot of the table location, e.g.
                 ' "Ventas.dbo.Clientes" gives "Clientes". Only tables whose location ends in their
                 ' own name are rebound, and they are pointed at "<DatabaseName>.dbo.<name>".
                 ' Tables with a different name keep the logon stored in the report.
-                Campo = rptTable.Location.Substring(rptTable.Location.LastIndexOf(".") + 1)
-                If Campo = rptTable.Name Then
+                NombreTabla = rptTable.Location.Substring(rptTable.Location.LastIndexOf(".") + 1)
+                If NombreTabla = rptTable.Name Then
                     cnTableLogOnInfo = rptTable.LogOnInfo
                     cnTableLogOnInfo.ConnectionInfo = Conex
                     rptTable.ApplyLogOnInfo(cnTableLogOnInfo)
-                    rptTable.Location = Conex.DatabaseName & ".dbo." & Campo
+                    rptTable.Location = Conex.DatabaseName & ".dbo." & NombreTabla
                 End If
             Next
         Else
@@ -688,18 +686,15 @@ Public Class RenvenixCrystal
                     End If
                 Next
                 If Not encontro Then
-                    Campo = rptTable.Location.Substring(rptTable.Location.LastIndexOf(".") + 1)
-                    If Campo = rptTable.Name Then
+                    NombreTabla = rptTable.Location.Substring(rptTable.Location.LastIndexOf(".") + 1)
+                    If NombreTabla = rptTable.Name Then
                         cnTableLogOnInfo = rpt.Database.Tables(rptTable.Name).LogOnInfo
                         cnTableLogOnInfo.ConnectionInfo = Conex
                         rptTable.ApplyLogOnInfo(cnTableLogOnInfo)
-                        rptTable.Location = Conex.DatabaseName & ".dbo." & Campo
+                        rptTable.Location = Conex.DatabaseName & ".dbo." & NombreTabla
                     End If
                 End If
             Next
         End If
-    End Sub
-
-    Public Sub New()
     End Sub
 End Class
