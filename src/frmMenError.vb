@@ -21,7 +21,7 @@ Public Class frmMenError
     Private Sub MuestroInf2()
         If cmdInf2.Tag = "0" Then
             cmdInf2.Text = "<<"
-            Me.Height = 205 'start_up_height, the height of the form when the button has its initial "<<" text
+            Me.Height = 205 ' The starting, collapsed height, while the button shows "<<".
         Else
             ' Tall enough to show txtInf2, which ends at y 455.
             Me.Height = 485
